@@ -10,10 +10,8 @@ Public Class ComWrapperCrystal2013
   Public Const EventsId As String = "27ea37a4-dc6d-40f4-9777-7f5ac7cd3663"
 
   Public Function DocumentoPrintPdf(ByVal pInput As CWDocumentPrintToFileInput) As CwResult
-    Dim pRes As New CwResult
     Dim bl As New BLCrystal2013
-    pRes = bl.DocumentoPrintPdf(pInput)
-    Return pRes
+    Return bl.DocumentoPrintPdf(pInput)
   End Function
 
   ''' <summary>

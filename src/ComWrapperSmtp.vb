@@ -9,10 +9,8 @@ Public Class ComWrapperSmtp
   Public Const EventsId As String = "bcfa8462-d304-40e8-89ae-7ffffbb841db"
 
   Public Function SendMail(ByVal msgInput As CWMensagemMailInput, ByVal srvInput As CWServidorSmtpInput) As CwResult
-    Dim pRes As New CwResult
     Dim bl As New BLSmtp
-    pRes = bl.SendMail(msgInput, srvInput)
-    Return pRes
+    Return bl.SendMail(msgInput, srvInput)
   End Function
 
   ''' <summary>

@@ -88,9 +88,9 @@ Public Class BLCrystal2013
             End With
 
 
-            Dim r1 As velvovoKernel2020.Result = cr.ExecutaMapa()
-            cRes.Tipo = r1.Tipo
-            cRes.Mensagem = r1.Mensagem
+            Dim resp As velvovoKernel2020.Result = cr.ExecutaMapa()
+            cRes.Tipo = resp.Tipo
+            cRes.Mensagem = resp.Mensagem
 
         Catch ex As Exception
             cRes.Tipo = CwResult.EnumResultType.error
